@@ -32,7 +32,7 @@ Public Class DataSet1
 
         Public Sub New()
             MyBase.New("Groups")
-            Me.PrimaryKey = New DataColumn() {Me.Columns.Add("GroupName", GetType(String))}
+            Me.Constraints.Add(New UniqueConstraint("GroupsKey", Me.Columns.Add("GroupName", GetType(String)), True))
         End Sub
 
         Public Function FindByGroupName(ByVal piGroupName As String) As GroupsRow
@@ -61,9 +61,9 @@ Public Class DataSet1
 
         Public Sub New()
             MyBase.New("GroupFileExt")
-            Me.PrimaryKey = New DataColumn() { _
+            Me.Constraints.Add(New UniqueConstraint("GroupFileExtKey", New DataColumn() { _
                 Me.Columns.Add("GroupName", GetType(String)), _
-                Me.Columns.Add("FileExt", GetType(String))}
+                Me.Columns.Add("FileExt", GetType(String))}, True))
         End Sub
 
         Public Function FindByGroupNameFileExt(ByVal piGroupName As String, ByVal piFileExt As String) As GroupFileExtRow

@@ -182,7 +182,7 @@ Public Class SelectiveBackupForm
         Dim liAppDir As DirectoryInfo = New DirectoryInfo(Path.GetDirectoryName(liThisAssembly.Location))
         For Each liFile As FileInfo In _
                 liAppDir.GetFiles("*.DLL", SearchOption.TopDirectoryOnly)
-            Dim liOtherAssembly As Assembly = Assembly.ReflectionOnlyLoadFrom(liFile.FullName)
+            Dim liOtherAssembly As Assembly = Assembly.LoadFrom(liFile.FullName)
             For Each liType As Type In _
                     liOtherAssembly.GetTypes()
                 If (liType.IsClass AndAlso Not liType.IsAbstract) Then
