@@ -12,7 +12,8 @@ Public Class DataSet1
         Me.DataSetName = "DataSet1"
         Me.Tables.Add(m_Groups)
         Me.Tables.Add(m_GroupFileExt)
-        Me.Relations.Add("Groups_GroupFileExt", m_Groups.Columns("GroupName"), m_GroupFileExt.Columns("GroupName"))
+        ' Without a foreign key constraint: Mono's ReadXml fails on the keyref that one writes.
+        Me.Relations.Add("Groups_GroupFileExt", m_Groups.Columns("GroupName"), m_GroupFileExt.Columns("GroupName"), False)
     End Sub
 
     Public ReadOnly Property Groups() As GroupsDataTable
@@ -32,7 +33,7 @@ Public Class DataSet1
 
         Public Sub New()
             MyBase.New("Groups")
-            Me.Constraints.Add(New UniqueConstraint("GroupsKey", Me.Columns.Add("GroupName", GetType(String)), True))
+            Me.PrimaryKey = New DataColumn() {Me.Columns.Add("GroupName", GetType(String))}
         End Sub
 
         Public Function FindByGroupName(ByVal piGroupName As String) As GroupsRow
@@ -61,9 +62,9 @@ Public Class DataSet1
 
         Public Sub New()
             MyBase.New("GroupFileExt")
-            Me.Constraints.Add(New UniqueConstraint("GroupFileExtKey", New DataColumn() { _
+            Me.PrimaryKey = New DataColumn() { _
                 Me.Columns.Add("GroupName", GetType(String)), _
-                Me.Columns.Add("FileExt", GetType(String))}, True))
+                Me.Columns.Add("FileExt", GetType(String))}
         End Sub
 
         Public Function FindByGroupNameFileExt(ByVal piGroupName As String, ByVal piFileExt As String) As GroupFileExtRow
