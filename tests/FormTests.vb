@@ -4,7 +4,7 @@ Imports System.ComponentModel
 ''' The window's own jobs. Each test starts from the default settings, backing up into a new
 ''' folder.
 ''' </summary>
-Public Class FormTests
+Partial Public Class FormTests
     Implements IDisposable
 
     Private ReadOnly m_Target As DirectoryInfo = NewFolder()
@@ -136,6 +136,7 @@ Public Class FormTests
             Assert.False(IsUpdateAvailable())
         Finally
             File.SetLastWriteTime(liProgram, liWritten)
+            My.Settings("UpdateUrl") = String.Empty
         End Try
     End Sub
 

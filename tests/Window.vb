@@ -5,6 +5,8 @@ Imports System.Reflection
 ''' </summary>
 Friend Module Window
 
+    Friend ReadOnly Repo As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."))
+
     ''' <summary>
     ''' A new folder under the temp folder holding the given files, each holding its own name.
     ''' </summary>
