@@ -43,11 +43,11 @@ Public Class EmailBackupWorker
                     Dim liFolder As DirectoryInfo = If(piForm.IsFolderRoot(), CType(liRoot, DirectoryInfo), CType(liRoot, FileInfo).Directory)
                     Dim liZipFile As String = Path.Combine(Path.GetTempPath(), liRoot.Name & ".zip")
                     Zip.ZipFolder(liFolder, piFiles, liZipFile)
-                    Dim liClient As New SmtpClient(liSetup.SmtpHostTextBox.Text, CInt(liSetup.SmtpPortTextBox.Text))
-                    If 0 < liSetup.UserNameTextBox.TextLength Then
-                        liClient.Credentials = New NetworkCredential(liSetup.UserNameTextBox.Text, liSetup.UserPasswordTextBox.Text)
-                    End If
-                    Using liMessage As New MailMessage(liSetup.UserNameTextBox.Text, liSetup.UserNameTextBox.Text, liRoot.Name, String.Empty)
+                    Using liClient As New SmtpClient(liSetup.SmtpHostTextBox.Text, CInt(liSetup.SmtpPortTextBox.Text)), _
+                            liMessage As New MailMessage(liSetup.UserNameTextBox.Text, liSetup.UserNameTextBox.Text, liRoot.Name, String.Empty)
+                        If 0 < liSetup.UserNameTextBox.TextLength Then
+                            liClient.Credentials = New NetworkCredential(liSetup.UserNameTextBox.Text, liSetup.UserPasswordTextBox.Text)
+                        End If
                         liMessage.Attachments.Add(New Attachment(liZipFile))
                         liClient.Send(liMessage)
                     End Using
