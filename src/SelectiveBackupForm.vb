@@ -97,14 +97,17 @@ Public Class SelectiveBackupForm
 
         Me.TreeView1.ContextMenuStrip = Me.ContextMenuStrip1
 
-        ' Any exception here skips the remaining steps. For example, a compression failure leaves
-        ' no workers or filters registered.
+        ' A compression failure is logged and still lets the workers and filters be registered.
         Try
             SetupCompression()
+        Catch ex As Exception
+            My.Application.Log.WriteException(ex)
+        End Try
+        Try
             RegisterWorkers()
             RegisterFilters()
         Catch ex As Exception
-            ' for now, eat exceptions
+            My.Application.Log.WriteException(ex)
         End Try
 
         AutoHotKey.AssignHotKeys(Me)
@@ -226,7 +229,7 @@ Public Class SelectiveBackupForm
         ' already set.
         If (0 = (CInt(File.GetAttributes(liPath)) And FILESYSTEM_ATTRIBUTE_COMPRESSION)) Then
             Dim liManagementObjectPath As String = _
-            String.Format("Win32_Directory.Name='{0}'", liPath)
+            String.Format("Win32_Directory.Name='{0}'", liPath.Replace("\", "\\"))
 
             Using liDirectory As New ManagementObject(liManagementObjectPath)
                 Dim liOutParams As ManagementBaseObject
