@@ -81,8 +81,12 @@ Public Class SelectiveBackupForm
         MyBase.OnLoad(e)
 
         ' Carries user settings forward from an earlier installed build, before anything reads
-        ' them.
-        My.Settings.Upgrade()
+        ' them, once: at the first start of this build.
+        If My.Settings.UpgradeRequired Then
+            My.Settings.Upgrade()
+            My.Settings.UpgradeRequired = False
+            My.Settings.Save()
+        End If
 
         Try
             ' The completion handler sets the flag that the exit handler waits on. If this call

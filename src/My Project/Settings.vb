@@ -85,6 +85,19 @@ Namespace My
         End Property
 
         ''' <summary>
+        ''' True until the settings of an earlier build have been carried forward by Upgrade.
+        ''' </summary>
+        <UserScopedSetting(), DefaultSettingValue("True")> _
+        Public Property UpgradeRequired() As Boolean
+            Get
+                Return CBool(Me("UpgradeRequired"))
+            End Get
+            Set(ByVal value As Boolean)
+                Me("UpgradeRequired") = value
+            End Set
+        End Property
+
+        ''' <summary>
         ''' Where AutoUpdate looks for a newer installer; empty means no check.
         ''' </summary>
         <ApplicationScopedSetting(), DefaultSettingValue("")> _
