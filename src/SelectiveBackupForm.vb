@@ -379,7 +379,7 @@ Public Class SelectiveBackupForm
     Private Shared Function GetExtensions(ByVal piFiles As List(Of FileInfo)) As String()
         Dim liArray As List(Of String) = New List(Of String)
         For Each liFileInfo As FileInfo In piFiles
-            Dim liKey As String = liFileInfo.Extension.ToUpper()
+            Dim liKey As String = liFileInfo.Extension.ToUpperInvariant()
             If Not liArray.Contains(liKey) Then
                 liArray.Add(liKey)
             End If
@@ -420,7 +420,7 @@ Public Class SelectiveBackupForm
             Dim liResult As New List(Of FileInfo)
             For Each liFileInfo As FileInfo In liFilteredFiles
                 If (FileAttributes.Archive = (liFileInfo.Attributes() And FileAttributes.Archive)) Then
-                    If (liFileInfo.Directory.FullName.StartsWith(liDirectory.FullName)) Then
+                    If ((liFileInfo.Directory.FullName & Path.DirectorySeparatorChar).StartsWith(liDirectory.FullName.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)) Then
                         liResult.Add(liFileInfo)
                     Else
                         My.Application.Log.WriteEntry( _
@@ -502,7 +502,7 @@ Public Class SelectiveBackupForm
                 piDestDir.Create()
             End If
 
-            If (liFile.FullName.StartsWith(liSourceDir.FullName)) Then
+            If (liFile.FullName.StartsWith(liSourceDir.FullName.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)) Then
                 ' Rebuilds the path relative to the source folder under the target. For example,
                 ' source C:\Src, file C:\Src\a\b.txt and target T give T\a\b.txt. Files outside
                 ' the source folder are logged and skipped.
