@@ -420,7 +420,7 @@ Public Class SelectiveBackupForm
             Dim liResult As New List(Of FileInfo)
             For Each liFileInfo As FileInfo In liFilteredFiles
                 If (FileAttributes.Archive = (liFileInfo.Attributes() And FileAttributes.Archive)) Then
-                    If ((liFileInfo.Directory.FullName & Path.DirectorySeparatorChar).StartsWith(liDirectory.FullName.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)) Then
+                    If (liFileInfo.FullName.StartsWith(liDirectory.FullName.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar)) Then
                         liResult.Add(liFileInfo)
                     Else
                         My.Application.Log.WriteEntry( _

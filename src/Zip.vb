@@ -25,7 +25,7 @@ Friend Class Zip
         For Each oLFile As System.IO.FileInfo In piFiles
             ' Archive folder is the file's directory minus the root path, e.g. root C:\Data, file
             ' in C:\Data\Sub gives \Sub; other files are logged and skipped.
-            If (oLFile.DirectoryName & IO.Path.DirectorySeparatorChar).StartsWith(piRootFolder.FullName.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar) Then piZipFile.AddFile(oLFile.FullName, oLFile.DirectoryName.Substring(piRootFolder.FullName.Length)) _
+            If oLFile.FullName.StartsWith(piRootFolder.FullName.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar) Then piZipFile.AddFile(oLFile.FullName, oLFile.DirectoryName.Substring(piRootFolder.FullName.Length)) _
             Else My.Application.Log.WriteEntry(String.Format("Skipping {0}", oLFile.FullName), TraceEventType.Warning)
         Next
     End Sub
