@@ -141,17 +141,17 @@ Public Class SelectiveBackupForm
                 Dim liInterface As Type = liType.GetInterface(GetType(IBackupWorker).FullName)
                 If (Not IsNothing(liInterface)) Then
                     Try
-                        Dim liListener As IBackupWorker = _
+                        Dim liWorker As IBackupWorker = _
                             Activator.CreateInstance(liType)
-                        m_BackupWorkers.Add(liListener)
+                        m_BackupWorkers.Add(liWorker)
                         ' Each worker is inserted just above the separator, so workers appear
                         ' below "Backup To..." in discovery order.
                         Dim liInsertAt As Integer = Me.ContextMenuStrip1.Items.IndexOf(ToolStripBackupWorkersSeparator)
-                        Dim liNew As New ToolStripMenuItem(liListener.MenuName())
+                        Dim liNew As New ToolStripMenuItem(liWorker.MenuName())
                         ' The Tag lets the worker's click handler reach this form through the
                         ' sender.
                         liNew.Tag = Me
-                        AddHandler liNew.Click, AddressOf liListener.ClickHandler
+                        AddHandler liNew.Click, AddressOf liWorker.ClickHandler
                         Me.ContextMenuStrip1.Items.Insert(liInsertAt, liNew)
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex)
@@ -173,9 +173,9 @@ Public Class SelectiveBackupForm
                 Dim liInterface As Type = liType.GetInterface(GetType(IBackupFilter).FullName)
                 If (Not IsNothing(liInterface)) Then
                     Try
-                        Dim liListener As IBackupFilter = _
+                        Dim liFilter As IBackupFilter = _
                             Activator.CreateInstance(liType)
-                        Me.m_BackupFilters.Add(liListener)
+                        Me.m_BackupFilters.Add(liFilter)
                     Catch ex As Exception
                         My.Application.Log.WriteException(ex)
                     End Try
@@ -196,15 +196,15 @@ Public Class SelectiveBackupForm
                     Dim liInterface As Type = liType.GetInterface(GetType(IBackupFilter).FullName)
                     If (Not IsNothing(liInterface)) Then
                         Try
-                            Dim liSearch As IBackupFilter = _
+                            Dim liFilter As IBackupFilter = _
                                 Activator.CreateInstance(liType)
                             ' Associations are made before the filter is added, so a throw on any
                             ' extension drops the whole filter.
-                            For Each liExtension As String In liSearch.GetExtensions()
+                            For Each liExtension As String In liFilter.GetExtensions()
                                 RegistryUtility.AssociateUserCommandToFileExtension( _
                                     liThisAssembly, liExtension)
                             Next
-                            Me.m_BackupFilters.Add(liSearch)
+                            Me.m_BackupFilters.Add(liFilter)
                         Catch ex As Exception
                             My.Application.Log.WriteException(ex)
                         End Try
@@ -351,11 +351,11 @@ Public Class SelectiveBackupForm
         Me.TreeView1.Nodes.Clear()
         Dim liExt() As String = GetExtensions(piFiles)
         For Each liExtension As String In liExt
-            Dim liPiChecked As Boolean = ( _
+            Dim liChecked As Boolean = ( _
                 liPrevious.Contains(liExtension) OrElse _
                 My.Settings.SelectedExtensions.Contains(liExtension))
             Dim liNewNode As TreeNode = Me.TreeView1.Nodes.Add(liExtension)
-            liNewNode.Checked = liPiChecked
+            liNewNode.Checked = liChecked
         Next
     End Sub
 
