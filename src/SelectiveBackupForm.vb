@@ -227,11 +227,10 @@ Public Class SelectiveBackupForm
     End Sub
 
     Private Sub SetupCompression()
-        Const FILESYSTEM_ATTRIBUTE_COMPRESSION As Integer = &H800
         Dim liPath As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData
         ' The folder is only compressed through WMI when the compressed attribute bit is not
         ' already set.
-        If (0 = (CInt(File.GetAttributes(liPath)) And FILESYSTEM_ATTRIBUTE_COMPRESSION)) Then
+        If (0 = (File.GetAttributes(liPath) And FileAttributes.Compressed)) Then
             Dim liManagementObjectPath As String = _
             String.Format("Win32_Directory.Name='{0}'", liPath.Replace("\", "\\"))
 
