@@ -555,7 +555,7 @@ Public Class SelectiveBackupForm
         Dim liChecked As Boolean = AnythingChecked()
         ' Backup is offered only while the current root still exists on disk and at least one type
         ' is ticked.
-        Dim liValid As Boolean = 0 < If(Me.m_RootDir IsNot Nothing AndAlso Me.m_RootDir.Exists, 1, If(Me.m_RootFile IsNot Nothing AndAlso Me.m_RootFile.Exists, 1, 0))
+        Dim liValid As Boolean = (Me.m_RootDir IsNot Nothing AndAlso Me.m_RootDir.Exists) OrElse (Me.m_RootFile IsNot Nothing AndAlso Me.m_RootFile.Exists)
         BackupToolStripMenuItem.Enabled = liValid AndAlso liChecked
         BackupToToolStripMenuItem.Enabled = liValid AndAlso liChecked
         RememberSelecToolStripMenuItem.Enabled = True
