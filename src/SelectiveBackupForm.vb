@@ -488,7 +488,6 @@ Public Class SelectiveBackupForm
 
     Private Sub Backup(ByVal piFiles As List(Of FileInfo), ByVal piDestDir As DirectoryInfo)
 
-        Dim liTargetDir As DirectoryInfo = piDestDir
         Dim liSourceDir As DirectoryInfo = Me.m_RootDir
         If IsNothing(liSourceDir) Then
             liSourceDir = Me.m_RootFile.Directory
@@ -505,7 +504,7 @@ Public Class SelectiveBackupForm
                 ' Rebuilds the path relative to the source folder under the target. For example,
                 ' source C:\Src, file C:\Src\a\b.txt and target T give T\a\b.txt. Files outside
                 ' the source folder are logged and skipped.
-                Dim liDestPath As String = liTargetDir.FullName + liFile.FullName.Substring(liSourceDir.FullName.Length)
+                Dim liDestPath As String = piDestDir.FullName + liFile.FullName.Substring(liSourceDir.FullName.Length)
                 Backup(liFile, New FileInfo(liDestPath))
             Else
                 My.Application.Log.WriteEntry(String.Format("Skipping {0}", liFile.FullName), TraceEventType.Warning)
